@@ -46,10 +46,6 @@ Partial Class main
         '
         Me.Timer_Serial.Enabled = True
         '
-        'In_SerialPort
-        '
-        Me.In_SerialPort.ParityReplace = CType(0, Byte)
-        '
         'ToolStrip1
         '
         Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Serial, Me.Port_Combo, Me.ToolStripLabel2, Me.Baud_Combo, Me.ToolStripButton1, Me.ToolStripButton2, Me.ToolStripButton3, Me.ToolStripButton4})
