@@ -18,7 +18,7 @@ mkdir -p "$here/bin"
 if [ ! -f "$here/bin/modemlines.so" ]; then
   gcc -shared -fPIC -o "$here/bin/modemlines.so" "$here/modemlines.c" -ldl
 fi
-dotnet build -nologo -v q "$here/ModbusDevice.vbproj" > /dev/null
+dotnet build -nologo -v q "$here/ModbusDevice.vbproj"
 export DEVICE_PROGRAM="$here/bin/Debug/net48/ModbusDevice.exe"
 export DEVICE_LINE=$(mktemp -u /tmp/modbus-line.XXXXXX)
 socat pty,raw,echo=0,link=/dev/ttyACM0 pty,raw,echo=0,link="$DEVICE_LINE" &
@@ -31,7 +31,7 @@ if [ -z "${DISPLAY-}" ]; then display="xvfb-run -a"; fi
 if [ "${1-}" = test ]; then
   $display dotnet test "$here/../tests"
 else
-  dotnet build -nologo -v q "$here/../src/MULMODBUS.vbproj" > /dev/null
+  dotnet build -nologo -v q "$here/../src/MULMODBUS.vbproj"
   mono "$DEVICE_PROGRAM" "$DEVICE_LINE" "$@" &
   pids="$pids $!"
   $display mono "$here/../src/bin/Debug/net48/MULMODBUS.exe"
