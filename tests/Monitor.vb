@@ -14,6 +14,14 @@ Friend Class Monitor
         Form.Show()
     End Sub
 
+    ''' <summary>Opens the devices' end of the line, for a test that plays the devices itself.</summary>
+    Public Function OpenDeviceLine() As IO.Ports.SerialPort
+        Dim line As New IO.Ports.SerialPort(Environment.GetEnvironmentVariable("DEVICE_LINE"))
+        line.Open()
+        line.DiscardInBuffer()
+        Return line
+    End Function
+
     ''' <summary>The value cell of device index 0 to 31.</summary>
     Public Function Value(ByVal device As Integer) As DataGridViewCell
         Return Form.DataGridView1(Form.ID_X(device) + 1, Form.ID_Y(device))

@@ -60,9 +60,7 @@ Public Class PollingTests
 
     <Fact>
     Public Sub RequestForIdOneIsFunctionFourForFiveRegistersWithCrc()
-        Using line As New IO.Ports.SerialPort(Environment.GetEnvironmentVariable("DEVICE_LINE")), monitor As New Monitor()
-            line.Open()
-            line.DiscardInBuffer()
+        Using monitor As New Monitor(), line As IO.Ports.SerialPort = monitor.OpenDeviceLine()
             Assert.True(monitor.WaitFor(Function() line.BytesToRead >= 8))
             Dim request(7) As Byte
             line.Read(request, 0, 8)
@@ -75,9 +73,7 @@ Public Class PollingTests
         ' The test answers on the devices' end: ID 1 with the reply of ID 3 under address 1, so its
         ' CRC fails; ID 2 with the reply of ID 3; ID 3 with its own (value 1, resolution 20000).
         Dim replyOfThree() As Byte = {3, 4, 10, 0, 0, 0, 1, 0, 0, &H4E, &H20, 0, 0, &HD0, &H1D}
-        Using line As New IO.Ports.SerialPort(Environment.GetEnvironmentVariable("DEVICE_LINE")), monitor As New Monitor()
-            line.Open()
-            line.DiscardInBuffer()
+        Using monitor As New Monitor(), line As IO.Ports.SerialPort = monitor.OpenDeviceLine()
             Dim answered As Func(Of Boolean) =
                 Function()
                     If line.BytesToRead >= 8 Then
