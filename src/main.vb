@@ -157,6 +157,9 @@ Public Class main
             If ReadState = 0 Then
                 device_no = 0
                 MODEL_NO = 0
+                If Not IsNumeric(DataGridView1(ID_X(device_no), ID_Y(device_no)).Value) OrElse DataGridView1(ID_X(device_no), ID_Y(device_no)).Value < 1 OrElse DataGridView1(ID_X(device_no), ID_Y(device_no)).Value > 247 Then
+                    DataGridView1(ID_X(device_no), ID_Y(device_no)).Value = 1
+                End If
                 Call read_CUR_command(DataGridView1(ID_X(device_no), ID_Y(device_no)).Value)
                 ReadState = 1
             Else

@@ -25,11 +25,12 @@ Public Class PollingTests
     Public Sub TypedIdIsPolledAndInvalidIdsAreResetToOne()
         Using monitor As New Monitor("1=100,1000", "40=4000,1000")
             Dim form As main = monitor.Form
+            form.DataGridView1(0, 0).Value = "abc"
             form.DataGridView1(0, 1).Value = "40"
             form.DataGridView1(0, 2).Value = "abc"
             form.DataGridView1(0, 3).Value = "300"
-            Assert.True(monitor.WaitFor(Function() monitor.Value(1).Value = "4.000" AndAlso monitor.Value(2).Value = "0.100" AndAlso monitor.Value(3).Value = "0.100"))
-            Assert.Equal({"1", "1"}, {2, 3}.Select(Function(row) CStr(form.DataGridView1(0, row).Value)))
+            Assert.True(monitor.WaitFor(Function() monitor.Value(0).Value = "0.100" AndAlso monitor.Value(1).Value = "4.000" AndAlso monitor.Value(2).Value = "0.100" AndAlso monitor.Value(3).Value = "0.100"))
+            Assert.Equal({"1", "1", "1"}, {0, 2, 3}.Select(Function(row) CStr(form.DataGridView1(0, row).Value)))
         End Using
     End Sub
 
