@@ -204,7 +204,7 @@ Public Class main
                             DataGridView1(ID_X(device_no) + 1, ID_Y(device_no)).Style.BackColor = Color.White
                             ' The reading is shown, and the miss count cleared, only when the
                             ' reply's address matches the ID in the grid.
-                            If DataGridView1(ID_X(device_no), ID_Y(device_no)).Value = RX_MSG(0) Then
+                            If IsNumeric(DataGridView1(ID_X(device_no), ID_Y(device_no)).Value) AndAlso DataGridView1(ID_X(device_no), ID_Y(device_no)).Value = RX_MSG(0) Then
                                 Call Update_Text(device_no)
                                 OPEN_ID(device_no) = 0
                             End If

@@ -72,8 +72,10 @@ Public Class PollingTests
     <Fact>
     Public Sub ReplyWithWrongCrcOrAddressIsNotShown()
         ' The test answers on the devices' end: ID 1 with the reply of ID 3 under address 1, so its
-        ' CRC fails; ID 2 with the reply of ID 3; ID 3 with its own (value 1, resolution 20000).
+        ' CRC fails; ID 2 with the reply of ID 3; ID 3 with its own (value 1, resolution 20000); ID 4
+        ' with its own, after its ID cell was edited to text while the request was out.
         Dim replyOfThree() As Byte = {3, 4, 10, 0, 0, 0, 1, 0, 0, &H4E, &H20, 0, 0, &HD0, &H1D}
+        Dim replyOfFour() As Byte = {4, 4, 10, 0, 0, 0, 1, 0, 0, &H4E, &H20, 0, 0, &HDB, &H5A}
         Using monitor As New Monitor(), line As IO.Ports.SerialPort = monitor.OpenDeviceLine()
             Dim answered As Func(Of Boolean) =
                 Function()
@@ -82,12 +84,16 @@ Public Class PollingTests
                         line.Read(request, 0, 8)
                         Dim reply() As Byte = replyOfThree.ToArray()
                         If request(0) = 1 Then reply(0) = 1
+                        If request(0) = 4 Then
+                            monitor.Form.DataGridView1(0, 3).Value = "abc"
+                            reply = replyOfFour
+                        End If
                         line.Write(reply, 0, reply.Length)
                     End If
-                    Return monitor.Value(2).Value = "0.01"
+                    Return monitor.Value(2).Value = "0.01" AndAlso CStr(monitor.Form.DataGridView1(0, 3).Value) = "1"
                 End Function
             Assert.True(monitor.WaitFor(answered))
-            Assert.Equal({"-", "-"}, {0, 1}.Select(Function(device) CStr(monitor.Value(device).Value)))
+            Assert.Equal({"-", "-", "-"}, {0, 1, 3}.Select(Function(device) CStr(monitor.Value(device).Value)))
         End Using
     End Sub
 End Class
