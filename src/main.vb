@@ -283,7 +283,7 @@ Public Class main
         Dim crc1, place, pollstate, crc2, poly As Integer
         crc2 = &HFFFF
         place = 0
-        poly = "&HA001"
+        poly = &HA001
         Do While (Msgsize > 0)
             Msgsize -= 1
             crc2 = crc2 Xor Text(place)
