@@ -316,7 +316,6 @@ Public Class main
     Private Sub Update_Text(ByVal num As Integer)
         Dim num1 As String
         Dim num2 As Byte
-        Dim intval As Integer
         DataGridView1(ID_X(num) + 1, ID_Y(num)).Style.BackColor = Color.White
         If MODEL_NO = 0 Then
             DIS_VAL = (CInt(RX_MSG(3)) << 24) + (CInt(RX_MSG(4)) << 16) + (CInt(RX_MSG(5)) << 8) + RX_MSG(6)
