@@ -279,24 +279,24 @@ Public Class main
     ''' This is the Modbus CRC-16, with start value FFFF and reflected polynomial A001. Msgsize is a
     ''' Byte, so at most 255 bytes are covered.
     ''' </summary>
-    Private Function CRC16_gen(ByVal Msgsize As Byte, ByVal Text() As Byte) As Integer
-        Dim crc1, place, pollstate, crc2, poly As Integer
-        crc2 = &HFFFF
+    Private Function CRC16_gen(ByVal Msgsize As Byte, ByVal Msg() As Byte) As Integer
+        Dim lsb, place, bit_no, crc, poly As Integer
+        crc = &HFFFF
         place = 0
         poly = &HA001
         Do While (Msgsize > 0)
             Msgsize -= 1
-            crc2 = crc2 Xor Text(place)
+            crc = crc Xor Msg(place)
             place += 1
-            For pollstate = 0 To 7
-                crc1 = crc2 Mod 2
-                crc2 = crc2 >> 1
-                If crc1 Then
-                    crc2 = crc2 Xor poly
+            For bit_no = 0 To 7
+                lsb = crc Mod 2
+                crc = crc >> 1
+                If lsb Then
+                    crc = crc Xor poly
                 End If
             Next
         Loop
-        Return crc2
+        Return crc
     End Function
     Private Sub Serial_Refresh()
         Dim CounterValue As Integer = 0
