@@ -314,8 +314,8 @@ Public Class main
         End If
     End Sub
     Private Sub Update_Text(ByVal num As Integer)
-        Dim num1 As String
-        Dim num2 As Byte
+        Dim digits As String
+        Dim digit_cnt As Byte
         DataGridView1(ID_X(num) + 1, ID_Y(num)).Style.BackColor = Color.White
         If MODEL_NO = 0 Then
             DIS_VAL = (CInt(RX_MSG(3)) << 24) + (CInt(RX_MSG(4)) << 16) + (CInt(RX_MSG(5)) << 8) + RX_MSG(6)
@@ -323,23 +323,23 @@ Public Class main
             DIS_VAL = (CInt(RX_MSG(5)) << 24) + (CInt(RX_MSG(6)) << 16) + (CInt(RX_MSG(3)) << 8) + RX_MSG(4)
         End If
         If DIS_VAL < 0 Then
-            num1 = -DIS_VAL
+            digits = -DIS_VAL
         Else
-            num1 = DIS_VAL
+            digits = DIS_VAL
         End If
         ' Leading zeros are added until there is at least one digit before the point, e.g. 1234
         ' with dec = 5 becomes "001234" and then "0.01234". 123456 with dec = 2 gives "1234.56".
-        num2 = num1.Length
-        Do While num2 <= dec
-            num2 += 1
-            num1 = "0" & num1
+        digit_cnt = digits.Length
+        Do While digit_cnt <= dec
+            digit_cnt += 1
+            digits = "0" & digits
         Loop
         Control.CheckForIllegalCrossThreadCalls = False
 
         If DIS_VAL < 0 Then
-            DataGridView1(ID_X(num) + 1, ID_Y(num)).Value = "-" + (Microsoft.VisualBasic.Mid(num1, 1, num2 - dec) + "." + Microsoft.VisualBasic.Mid(num1, 1 + num2 - dec, num2))
+            DataGridView1(ID_X(num) + 1, ID_Y(num)).Value = "-" + (Microsoft.VisualBasic.Mid(digits, 1, digit_cnt - dec) + "." + Microsoft.VisualBasic.Mid(digits, 1 + digit_cnt - dec, digit_cnt))
         Else
-            DataGridView1(ID_X(num) + 1, ID_Y(num)).Value = (Microsoft.VisualBasic.Mid(num1, 1, num2 - dec) + "." + Microsoft.VisualBasic.Mid(num1, 1 + num2 - dec, num2))
+            DataGridView1(ID_X(num) + 1, ID_Y(num)).Value = (Microsoft.VisualBasic.Mid(digits, 1, digit_cnt - dec) + "." + Microsoft.VisualBasic.Mid(digits, 1 + digit_cnt - dec, digit_cnt))
         End If
 
         Control.CheckForIllegalCrossThreadCalls = True
